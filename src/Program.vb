@@ -1,0 +1,12 @@
+Imports Wisej.Web
+
+Module Program
+
+    Public Sub Main()
+
+        ' Assigning MainPage displays this page when the application starts.
+        Application.MainPage = New Floorplan()
+
+    End Sub
+
+End Module

@@ -1,0 +1,35 @@
+Imports System
+Imports System.Runtime
+Imports Microsoft.AspNetCore.Builder
+Imports Microsoft.AspNetCore.Hosting
+Imports Microsoft.Extensions.Configuration
+Imports Microsoft.Extensions.DependencyInjection
+Imports Microsoft.Extensions.Hosting
+Imports Microsoft.AspNetCore.StaticFiles
+Imports Microsoft.AspNetCore.Http
+Imports Wisej.Core
+
+Public Class Startup
+    <STAThread>
+    Public Shared Sub Main(args As String())
+
+        Dim builder = WebApplication.CreateBuilder(New WebApplicationOptions With {
+            .Args = args,
+            .WebRootPath = "./"
+        })
+
+        Dim app = builder.Build()
+        app.UseWisej()
+
+
+        ' The match is case-sensitive: paths ending in ".json" bypass the file server, but ".JSON"
+        ' is still served.
+        app.UseWhen(Function(context As HttpContext) Not context.Request.Path.Value.EndsWith(".json", StringComparison.InvariantCulture),
+            Sub(appBuilder As IApplicationBuilder)
+                appBuilder.UseFileServer()
+            End Sub)
+
+        app.Run()
+
+    End Sub
+End Class
