@@ -97,6 +97,10 @@ Public Class Floorplan
 
         If OverlayWidget Is Nothing Then
             OverlayWidget = New OverlayCanvasWidget()
+            _overlayMenu = New ContextMenu()
+            _overlayMenu.MenuItems.Add(New MenuItem("Paste", Sub(s, e) OverlayWidget.Call("pasteFromClipboard")))
+            _overlayMenu.MenuItems.Add(New MenuItem("Load image...", Sub(s, e) OverlayWidget.Call("loadImageFile")))
+            OverlayWidget.ContextMenu = _overlayMenu
         End If
 
         If OverlayWidget.Parent IsNot panPicRoom Then
