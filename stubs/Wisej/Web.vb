@@ -109,11 +109,14 @@ Namespace Wisej.Web
         Public Sub PerformLayout()
         End Sub
 
-        Protected Overridable ReadOnly Property Kind As String
-            Get
-                Return "panel"
-            End Get
-        End Property
+        ' What the browser draws: the name of the stand-in's class, such as "button" or "widget".
+        Private Function Kind() As String
+            Dim type = Me.GetType()
+            While type.Assembly IsNot GetType(Control).Assembly
+                type = type.BaseType
+            End While
+            Return type.Name.ToLowerInvariant()
+        End Function
 
         ''' <summary>What the browser draws of this control and its children; index gets the ids that
         ''' browser events may name.</summary>
@@ -173,12 +176,6 @@ Namespace Wisej.Web
                 Size = value
             End Set
         End Property
-
-        Protected Overrides ReadOnly Property Kind As String
-            Get
-                Return "page"
-            End Get
-        End Property
     End Class
 
     Public Class Panel
@@ -196,44 +193,20 @@ Namespace Wisej.Web
 
     Public Class GroupBox
         Inherits Control
-
-        Protected Overrides ReadOnly Property Kind As String
-            Get
-                Return "group"
-            End Get
-        End Property
     End Class
 
     Public Class Button
         Inherits Control
-
-        Protected Overrides ReadOnly Property Kind As String
-            Get
-                Return "button"
-            End Get
-        End Property
     End Class
 
     Public Class Label
         Inherits Control
 
         Public Property AutoSize As Boolean
-
-        Protected Overrides ReadOnly Property Kind As String
-            Get
-                Return "label"
-            End Get
-        End Property
     End Class
 
     Public Class RadioButton
         Inherits Control
-
-        Protected Overrides ReadOnly Property Kind As String
-            Get
-                Return "radio"
-            End Get
-        End Property
     End Class
 
     Public Class PictureBox
@@ -290,12 +263,6 @@ Namespace Wisej.Web
         Public Function [Call](name As String, ParamArray args As Object()) As Object
             Return Session.Current?.Call(Id, name, args)
         End Function
-
-        Protected Overrides ReadOnly Property Kind As String
-            Get
-                Return "widget"
-            End Get
-        End Property
 
         Friend Overrides Function Describe(index As Dictionary(Of Integer, Control)) As Dictionary(Of String, Object)
             Dim d = MyBase.Describe(index)

@@ -5,7 +5,7 @@
     var els = {}, seen, menu;
     var style = document.createElement("style");
     style.textContent = "*{box-sizing:border-box}body{margin:0;font:13px sans-serif}" +
-        ".w-group{border:1px solid #aaa;border-radius:3px}.w-title{position:absolute;top:-9px;left:8px;background:#fff;padding:0 3px}" +
+        ".w-groupbox{border:1px solid #aaa;border-radius:3px}.w-title{position:absolute;top:-9px;left:8px;background:#fff;padding:0 3px}" +
         ".w-head{height:28px;padding:5px;background:#446;color:#fff;font-weight:bold}.w-menu{position:fixed;z-index:99999;background:#fff;border:1px solid #888}" +
         ".w-menu div{padding:4px 16px;cursor:default}.w-menu div:hover{background:#ddd}";
     document.head.appendChild(style);
@@ -13,13 +13,13 @@
     function send(m) { ws.send(JSON.stringify(m)); }
 
     function create(c) {
-        var el = document.createElement(c.k == "button" ? "button" : c.k == "radio" ? "label" : "div");
+        var el = document.createElement(c.k == "button" ? "button" : c.k == "radiobutton" ? "label" : "div");
         el.className = "w-" + c.k;
         el.body = el.txt = el;
-        if (c.k == "radio") {
+        if (c.k == "radiobutton") {
             el.innerHTML = "<input type='radio'><span></span>";
             el.txt = el.lastChild;
-        } else if (c.k == "group") {
+        } else if (c.k == "groupbox") {
             el.txt = el.appendChild(document.createElement("span"));
             el.txt.className = "w-title";
         } else if (c.hd) {
@@ -32,7 +32,7 @@
         }
         el.onclick = function (e) {
             e.stopPropagation();
-            if (c.k != "radio" || e.target.tagName == "INPUT") send({ t: "e", i: c.i });
+            if (c.k != "radiobutton" || e.target.tagName == "INPUT") send({ t: "e", i: c.i });
         };
         el.oncontextmenu = function (e) {
             if (!el.c.m) return;
@@ -58,7 +58,7 @@
         s.zIndex = z;
         el.title = c.tt;
         if (el.txt) el.txt.textContent = c.t;
-        if (c.k == "radio") el.firstChild.name = "r" + parent.id;
+        if (c.k == "radiobutton") el.firstChild.name = "r" + parent.id;
         if (el.parentNode != parent) parent.appendChild(el);
         el.body.id = "b" + c.i;
         c.c.forEach(function (child, i) { render(child, el.body, c.c.length - i); });
