@@ -26,8 +26,8 @@ Namespace Wisej.Core
             Dim root = app.ApplicationServices.GetRequiredService(Of IWebHostEnvironment)().WebRootPath
             Dim startup = JsonDocument.Parse(File.ReadAllText(Path.Combine(root, "Default.json"))).RootElement.GetProperty("startup").GetString()
             Dim parts = startup.Split(","c)
-            Dim method = Type.GetType(parts(0).Substring(0, parts(0).LastIndexOf("."c)) & "," & parts(1), True).
-                GetMethod(parts(0).Substring(parts(0).LastIndexOf("."c) + 1))
+            Dim dot = parts(0).LastIndexOf("."c)
+            Dim method = Type.GetType(parts(0).Substring(0, dot) & "," & parts(1), True).GetMethod(parts(0).Substring(dot + 1))
             Dim script As String
             Using reader As New StreamReader(GetType(Session).Assembly.GetManifestResourceStream("wisej.js"))
                 script = reader.ReadToEnd()

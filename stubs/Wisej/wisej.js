@@ -30,6 +30,7 @@
         } else if (c.k != "label" && c.k != "button") {
             el.txt = null;
         }
+        el.body.id = "b" + c.i;
         el.onclick = function (e) {
             e.stopPropagation();
             if (c.k != "radiobutton" || e.target.tagName == "INPUT") send({ t: "e", i: c.i });
@@ -60,7 +61,6 @@
         if (el.txt) el.txt.textContent = c.t;
         if (c.k == "radiobutton") el.firstChild.name = "r" + parent.id;
         if (el.parentNode != parent) parent.appendChild(el);
-        el.body.id = "b" + c.i;
         c.c.forEach(function (child, i) { render(child, el.body, c.c.length - i); });
         if (c.k == "widget" && el.init !== c.init) {
             el.init = c.init;
