@@ -22,9 +22,8 @@ Public Class Startup
         app.UseWisej()
 
 
-        ' The match is case-sensitive: paths ending in ".json" bypass the file server, but ".JSON"
-        ' is still served.
-        app.UseWhen(Function(context As HttpContext) Not context.Request.Path.Value.EndsWith(".json", StringComparison.InvariantCulture),
+        ' Paths ending in ".json", in any casing, bypass the file server.
+        app.UseWhen(Function(context As HttpContext) Not context.Request.Path.Value.EndsWith(".json", StringComparison.OrdinalIgnoreCase),
             Sub(appBuilder As IApplicationBuilder)
                 appBuilder.UseFileServer()
             End Sub)

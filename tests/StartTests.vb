@@ -16,8 +16,10 @@ Public Class StartTests
         End Using
 
         File.WriteAllText("probe.txt", "served")
+        File.WriteAllText("probe.JSON", "{}")
         Assert.Equal(HttpStatusCode.OK, Server.Http.GetAsync(Server.Address & "/probe.txt").Result.StatusCode)
         Assert.Equal(HttpStatusCode.NotFound, Server.Http.GetAsync(Server.Address & "/Default.json").Result.StatusCode)
+        Assert.Equal(HttpStatusCode.NotFound, Server.Http.GetAsync(Server.Address & "/probe.JSON").Result.StatusCode)
     End Sub
 
 End Class
