@@ -129,6 +129,8 @@ Public Class Floorplan
         AddHandler t.Tick,
         Sub(ss, ee)
             Try
+                ' Once the client is ready, by its event or by a ping, the timer only stops.
+                If _overlayClientReady Then Exit Sub
                 Dim ping As Object = OverlayWidget.Call("getApiVersion")
                 Dim s As String = TryCast(ping, String)
                 Debug.WriteLine("Overlay ping getApiVersion = " & If(s, "(null)"))
@@ -142,9 +144,8 @@ Public Class Floorplan
                     Debug.WriteLine("[Overlay] clientReady (server-ping)")
                 End If
             Finally
-                ' This is a one-shot timer. It is stopped and disposed in Finally so it never
-                ' ticks again, even when the call throws.
-                t.Stop() : t.Dispose()
+                ' Until then it pings again each tick.
+                If _overlayClientReady Then t.Stop() : t.Dispose()
             End Try
         End Sub
         t.Start()

@@ -76,8 +76,9 @@ Public NotInheritable Class PageSession
         Loop
     End Function
 
+    ''' <summary>The next count calls, past the fallback's pings.</summary>
     Public Function Calls(count As Integer) As String()
-        Return Enumerable.Range(0, count).Select(Function(i) NextCall()).ToArray()
+        Return Enumerable.Range(0, Integer.MaxValue).Select(Function(i) NextCall()).Where(Function(f) f <> "getApiVersion").Take(count).ToArray()
     End Function
 
     Public Shared Function Controls(parent As JsonElement) As IEnumerable(Of JsonElement)

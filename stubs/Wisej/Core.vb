@@ -66,6 +66,8 @@ Namespace Wisej.Core
 
         Friend ReadOnly Id As String = Guid.NewGuid().ToString("N")
         Friend Property MainPage As Page
+        ''' <summary>The browser has gone away; the session's timers stop.</summary>
+        Friend Property Ended As Boolean
 
         Private _tail As Task = Task.CompletedTask
         Private _socket As WebSocket
@@ -155,6 +157,8 @@ Namespace Wisej.Core
                     End If
                 Loop
             Catch ex As WebSocketException
+            Finally
+                Ended = True
             End Try
         End Function
 

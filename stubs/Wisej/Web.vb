@@ -280,7 +280,8 @@ Namespace Wisej.Web
         End Sub
     End Class
 
-    ''' <summary>Ticks on the server each Interval, as one of the session's events.</summary>
+    ''' <summary>Ticks on the server each Interval, as one of the session's events, until the session
+    ''' ends.</summary>
     Public Class Timer
         Inherits Component
 
@@ -293,7 +294,7 @@ Namespace Wisej.Web
         Public Sub Start()
             Dim session = Core.Session.Current
             [Stop]()
-            _timer = New Threading.Timer(Sub() session.Post(AddressOf OnTick), Nothing, Interval, Interval)
+            _timer = New Threading.Timer(Sub() If session.Ended Then [Stop]() Else session.Post(AddressOf OnTick), Nothing, Interval, Interval)
         End Sub
 
         Private Sub OnTick()
