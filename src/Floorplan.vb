@@ -131,8 +131,7 @@ Public Class Floorplan
             Try
                 ' Once the client is ready, by its event or by a ping, the timer only stops.
                 If _overlayClientReady Then Exit Sub
-                Dim ping As Object = OverlayWidget.Call("getApiVersion")
-                Dim s As String = TryCast(ping, String)
+                Dim s As String = TryCast(OverlayWidget.Call("getApiVersion"), String)
                 Debug.WriteLine("Overlay ping getApiVersion = " & If(s, "(null)"))
 
                 ' Checking the flag stops the queue from being replayed twice when the clientready
